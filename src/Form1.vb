@@ -230,7 +230,7 @@ Public Class Form1
 
             'Redraw screen 1
             SigPlusNET1.LCDSendGraphic(0, 2, 10, 0, prescription)
-            SigPlusNET1.LCDSendGraphic(0, 2, 11, 10, prescnums)
+            SigPlusNET1.LCDSendGraphic(0, 2, 10, 11, prescnums)
             SigPlusNET1.LCDSendGraphic(0, 2, 10, 64, checkboxes)
             SigPlusNET1.LCDSendGraphic(0, 2, 70, 110, next_clear)
 
